@@ -20,14 +20,14 @@ Public Class MainForm
         AddField(table, "Pass", CurrentPass, 20)
         AddField(table, "Connection string", ConnectionString, 20)
         table.Controls.Add(New Label With {.Text = "Screenshot", .AutoSize = True})
-        table.Controls.Add(New PictureBox With {.Name = "Screenshot", .WaitOnLoad = True, .ImageLocation = Screenshot,
+        table.Controls.Add(New PictureBox With {.WaitOnLoad = True, .ImageLocation = Screenshot,
                                                 .SizeMode = PictureBoxSizeMode.Zoom, .Size = New Size(480, 270)})
         Controls.Add(table)
     End Sub
 
     Private Sub AddField(ByVal table As TableLayoutPanel, ByVal caption As String, ByVal value As String, ByVal height As Integer)
         table.Controls.Add(New Label With {.Text = caption, .AutoSize = True})
-        table.Controls.Add(New TextBox With {.Name = caption, .Text = value, .ReadOnly = True, .Multiline = True,
+        table.Controls.Add(New TextBox With {.Text = value, .ReadOnly = True, .Multiline = True,
                                              .ScrollBars = ScrollBars.Vertical, .Width = 480, .Height = height})
     End Sub
 
