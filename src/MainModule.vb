@@ -29,8 +29,7 @@ Module MainModule
                     End With
 
                 Case "-error"
-                    Dim errormsg As String = args(1)
-                    mf.ExceptionMessage = errormsg
+                    mf.ExceptionMessage = args(1)
                 ' Any other switch still opens the form, with no fields set.
                 Case Else
 
